@@ -1,0 +1,237 @@
+Option Strict Off
+
+Imports System.Net
+Imports System.Net.Sockets
+
+Imports System.IO
+Imports System.Text
+Imports System.Threading
+
+''' <summary>
+''' Test form that logs in to the device over TCP, switches outlet 1 and logs incoming frames; the
+''' outlet buttons stay disabled until a login attempt.
+''' </summary>
+Public Class ControlTest
+    Private _IPSettings As New List(Of String())
+    Private WriteStatus As DelegateWriteStatus = New DelegateWriteStatus(AddressOf WriteToLog)
+    Private tcp As New TcpClient
+    Private stream As NetworkStream
+    Private tcpListener As TcpListener
+    Private listener As Thread
+
+    Public Delegate Sub DelegateWriteStatus(MsgString As String)
+
+#Region "P/Invoke"
+    Private Declare Function Wow64DisableWow64FsRedirection Lib "Kernel32.dll" (ByRef OldValue As Long) As Long
+    Private Declare Function Wow64RevertWow64FsRedirection Lib "Kernel32.dll" (ByRef OldValue As Long) As Long
+#End Region
+
+    Private Sub btnLogin_Click(sender As Object, e As EventArgs) Handles btnLogin.Click
+
+        Dim x As Integer = 0
+        Dim serverIP As New IPAddress(New Byte() {&HC0, &HA8, &H8, &H14})
+        Dim serverEndPoint As New IPEndPoint(serverIP, 60000)
+        Dim serverpoll As IPEndPoint = serverEndPoint
+        Dim rxdata(251) As Byte
+
+        'Login
+        Dim LoginHeader As Byte() = {&HFE, &H10, &H0, &H2, &H2}
+        Dim LoginDetails As Byte() = Encoding.ASCII.GetBytes("user|password")
+        Dim LoginChecksum As Byte() = {&H0, &HFF}
+        Dim LoginMessage As Byte()
+        Dim LoginCommand As Byte() = {&HFE, &H9, &H0, &H20, &H1, &H1, &H1, &H0, &H0, &H0, &H0, &H2A, &HFF}
+        Dim i As Integer = 0
+        Dim v2 As Integer
+
+
+        ' Checksum covers header and details only, not the trailing checksum bytes. Example: the
+        ' header alone sums to 254+16+0+2+2 = 274.
+        For i = 0 To LoginHeader.Length - 1
+            v2 += LoginHeader(i)
+        Next
+        For i = 0 To LoginDetails.Length - 1
+            v2 += LoginDetails(i)
+        Next
+
+        ' Keeps only the low 7 bits, so 274 gives 274 And 127 = 18. The second checksum byte stays
+        ' &HFF, which ends the frame.
+        LoginChecksum(0) = v2 And 127
+
+        LoginMessage = LoginHeader.Concat(LoginDetails).Concat(LoginChecksum).ToArray()
+
+        ' A second click reuses the open connection instead of connecting again.
+        If Not tcp.Connected Then
+            tcp.Connect("192.168.8.12", 60000)
+        End If
+
+
+        If tcp.Connected Then
+            ' The outlet buttons write through this shared stream, so it must be set here before
+            ' they are used.
+            stream = tcp.GetStream()
+            stream.Write(LoginMessage, 0, LoginMessage.Length)
+        End If
+
+        If rxdata(5) = 1 Then
+            WriteToLog("Logged In!" & vbCrLf)
+        End If
+
+        Dim ts1 As Threading.ThreadStart = New Threading.ThreadStart(AddressOf PingListener)
+        listener = New Threading.Thread(ts1)
+        listener.Start()
+
+        btnOutlet1ON.Enabled = True
+        btO1OFF.Enabled = True
+
+    End Sub
+
+
+    ''' <summary>
+    ''' Runs on its own thread while the client is connected; any exception ends the loop without a
+    ''' log entry.
+    ''' </summary>
+    Private Sub PingListener()
+
+        Dim pingresponse As Byte() = {&HFE, &H3, &H0, &H1, &H10, &H12, &HFF}
+
+        Try
+            Dim nwStream As NetworkStream = tcp.GetStream()
+            Do While (tcp.Connected)
+                nwStream = tcp.GetStream()
+                If (nwStream.CanRead And nwStream.DataAvailable) Then
+
+
+                    Dim myReadBuffer(tcp.ReceiveBufferSize) As Byte
+                    Dim SaveString As String = ""
+                    Dim ASCIIString As String = ""
+                    Dim i As Integer = 0
+
+
+                    ' Clears the buffer so bytes left from a longer earlier read are not logged
+                    ' again.
+                    For i = 0 To tcp.ReceiveBufferSize - 1
+                        myReadBuffer(i) = 0
+                    Next
+
+                    nwStream.Read(myReadBuffer, 0, tcp.ReceiveBufferSize)
+
+                    ' Stops at the first &HFF byte, which ends every frame this form sends. Text
+                    ' starts at index 5, after the five header bytes.
+                    For i = 0 To tcp.ReceiveBufferSize - 1
+                        If myReadBuffer(i) <> 255 Then
+                            SaveString = SaveString & String.Format("{0:x}", myReadBuffer(i))
+                            If i > 4 Then
+                                ASCIIString = ASCIIString & Encoding.ASCII.GetString(myReadBuffer, i, 1)
+                            End If
+                            SaveString = SaveString & " "
+                        Else
+                            SaveString = SaveString & String.Format("{0:x}", myReadBuffer(i))
+                            If i > 4 Then
+                                ASCIIString = ASCIIString & Encoding.ASCII.GetString(myReadBuffer, i, 1)
+                            End If
+                            SaveString = SaveString & " "
+                            Exit For
+                        End If
+                    Next
+
+                    SaveString = SaveString & vbCrLf & vbCrLf
+                    ASCIIString = ASCIIString & vbCrLf & vbCrLf
+
+                    ' Frames with byte 3 equal to 1 are answered with the fixed ping reply, and
+                    ' their hex is not logged.
+                    If myReadBuffer(3) = 1 Then
+                        Dim PingString As String = "Ping Response Sent."
+                        nwStream.Write(pingresponse, 0, pingresponse.Length)
+                    Else
+                        WriteToLog(SaveString)
+                    End If
+                    WriteToLog(ASCIIString)
+
+                End If
+                ' Polls every 2 ms instead of blocking on Read, so the loop notices the connection
+                ' dropping.
+                Threading.Thread.Sleep(2)
+            Loop
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub ControlTest_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        Try
+            tcpListener.Stop()
+        Catch ex As Exception
+        End Try
+
+        ' Repeats Abort until the listener thread has actually ended.
+        Do While listener IsNot Nothing AndAlso listener.IsAlive
+            listener.Abort()
+        Loop
+
+        If tcp.Connected Then
+            tcp.Close()
+        End If
+
+    End Sub
+
+
+    Private Sub WriteToLog(strText As String)
+        ' The listener thread calls this, so UI updates are marshalled back to the form thread.
+        ' Invoke blocks the caller until the text is appended.
+        If Me.InvokeRequired Then
+            Me.Invoke(WriteStatus, strText)
+        Else
+            txtStatus.AppendText(strText)
+        End If
+    End Sub
+
+
+    Private Sub btnOutlet1ON_Click(sender As Object, e As EventArgs) Handles btnOutlet1ON.Click
+
+        Dim command As Byte() = {&HFE, &HA, &H0, &H80, &H2, &H30, &H30, &H30, &H31, &H7C, &H39, &H39, &H39, &HFF}
+        Dim SaveString As String = ""
+        Dim ASCIIString As String = ""
+        Dim rxdata(251) As Byte
+
+        Try
+            If tcp.Connected Then
+                stream.Write(command, 0, command.Length)
+                btO1OFF.Enabled = True
+            Else
+                btnLogin.Enabled = True
+                WriteToLog("Connection closed" & vbCrLf)
+            End If
+        Catch ex As Exception
+            WriteToLog("Error: " & ex.Message + vbCrLf)
+        End Try
+    End Sub
+
+
+    Private Sub btO1OFF_Click(sender As Object, e As EventArgs) Handles btO1OFF.Click
+
+        Dim command As Byte() = {&HFE, &H9, &H0, &H41, &H1, &H1, &H0, &H0, &H0, &H0, &H0, &H4A, &HFF}
+        Dim SaveString As String = ""
+        Dim ASCIIString As String = ""
+        Dim rxdata(251) As Byte
+
+        Try
+            If tcp.Connected Then
+                stream.Write(command, 0, command.Length)
+                btnOutlet1ON.Enabled = True
+            Else
+                btnOutlet1ON.Enabled = False
+                btnLogin.Enabled = True
+                WriteToLog("Connection closed" & vbCrLf)
+                btnOutlet1ON.Enabled = False
+                btnLogin.Enabled = True
+            End If
+        Catch ex As Exception
+            WriteToLog("Error: " & ex.Message + vbCrLf)
+            btnOutlet1ON.Enabled = False
+            btnLogin.Enabled = True
+            btO1OFF.Enabled = False
+        End Try
+    End Sub
+
+
+End Class

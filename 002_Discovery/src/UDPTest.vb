@@ -1,0 +1,71 @@
+Imports System.Net.Sockets
+Imports System.Net
+Imports System.Text
+Imports System.Threading
+
+Public Class UDPTest
+    Dim _messageReceived As Boolean = False
+
+    Private Sub UDPTest_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ThreadPool.QueueUserWorkItem(Sub() ReceiveMessages())
+    End Sub
+
+    Private Sub ReceiveMessages()
+
+        Dim PACKETSIZE As Integer = 0
+        Dim broadcast As New IPEndPoint(IPAddress.Broadcast, 54632)
+        Dim udpSock As New UdpClient()
+        udpSock.EnableBroadcast = True
+        'Client to Server
+        Dim broadcastEndPoint As IPEndPoint = broadcast
+        Dim comm As String = "Discover"
+        Dim CommBytes As Byte() = Encoding.ASCII.GetBytes(comm)
+        Dim send As Integer = 0
+        Dim RemotePort As Integer = 0
+        'Server Receive
+        Dim receiveEndpoint As New IPEndPoint(IPAddress.Any, 54632)
+        Dim s As New UDPState
+
+        s.RemoteEndPoint = receiveEndpoint
+        s.Client = udpSock
+        Dim receiveBytes As Byte()
+
+
+        udpSock.Connect(IPAddress.Broadcast, 54632)
+
+        udpSock.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), s)
+        Do Until _messageReceived
+            Thread.Sleep(100)
+        Loop
+
+    End Sub
+
+    Private Sub ReceiveCallback(ByVal ar As IAsyncResult)
+        Dim u As UdpClient = CType(ar.AsyncState, UDPState).Client
+        Dim e As IPEndPoint = CType(ar.AsyncState, UDPState).RemoteEndPoint
+
+        Try
+            Dim receiveBytes As Byte() = u.EndReceive(ar, e)
+            Dim receiveString As String = Encoding.ASCII.GetString(receiveBytes)
+            Dim parts() As String = receiveString.Split(","c)
+            Dim row(2) As Object
+            row(0) = parts(0)
+            row(1) = e.Address.ToString
+            row(2) = parts(1)
+            _messageReceived = True
+
+        Catch ex As SocketException
+            Throw ex
+        Catch ex As Exception
+            Throw ex
+        End Try
+    End Sub
+
+    Public Class UDPState
+        'Used to encapsulate the IP and port information 
+        'and hold  the socket for transmission and receiving
+        Public Property RemoteEndPoint As IPEndPoint
+        Public Property Client As UdpClient
+    End Class
+
+End Class
