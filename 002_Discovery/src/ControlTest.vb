@@ -61,7 +61,7 @@ Public Class ControlTest
 
         ' A second click reuses the open connection instead of connecting again.
         If Not tcp.Connected Then
-            tcp.Connect("192.168.8.12", 60000)
+            tcp.Connect(ConfigurationManager.AppSettings("ControlTestAddress"), 60000)
         End If
 
 

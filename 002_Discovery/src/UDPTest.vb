@@ -13,7 +13,7 @@ Public Class UDPTest
     Private Sub ReceiveMessages()
 
         Dim PACKETSIZE As Integer = 0
-        Dim broadcast As New IPEndPoint(IPAddress.Broadcast, 54632)
+        Dim broadcast As New IPEndPoint(IPAddress.Parse(ConfigurationManager.AppSettings("DiscoveryAddress")), 54632)
         Dim udpSock As New UdpClient()
         udpSock.EnableBroadcast = True
         'Client to Server
@@ -31,7 +31,8 @@ Public Class UDPTest
         Dim receiveBytes As Byte()
 
 
-        udpSock.Connect(IPAddress.Broadcast, 54632)
+        udpSock.Connect(broadcast)
+        send = udpSock.Send(CommBytes, CommBytes.Length)
 
         udpSock.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), s)
         Do Until _messageReceived
@@ -52,6 +53,7 @@ Public Class UDPTest
             row(0) = parts(0)
             row(1) = e.Address.ToString
             row(2) = parts(1)
+            Me.Invoke(New MethodInvoker(Sub() lblReply.Text = String.Join(", ", row)))
             _messageReceived = True
 
         Catch ex As SocketException

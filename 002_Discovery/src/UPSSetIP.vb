@@ -132,7 +132,6 @@ Public Class UPSSetIP
                 DiscoverForm.Discover()
             End If
             If aUDPClient IsNot Nothing Then
-                aUDPClient.Client.Shutdown(SocketShutdown.Both)
                 aUDPClient.Close()
             End If
             MyBase.Dispose()
@@ -140,9 +139,6 @@ Public Class UPSSetIP
             MsgBox(ex.Message)
         Finally
             If aUDPClient IsNot Nothing Then
-                If Not aUDPClient.Client Is Nothing Then
-                    aUDPClient.Client.Shutdown(SocketShutdown.Both)
-                End If
                 aUDPClient.Close()
             End If
         End Try
