@@ -37,13 +37,13 @@ Public Class DiscoveryTests
 
     <Fact>
     Public Sub UDPTest_ShowsTheFirstReply()
-        Using responder As New UdpResponder(DiscoveryAddress, 54632, PowerUnitReply)
+        Using responder As New UdpResponder(DiscoveryAddress, 54632, PowerUnitReply) With {.ReplyFrom = "127.0.0.24"}
             Dim form As New UDPTest()
             form.Show()
             PumpUntil(Function() form.lblReply.Text <> "")
 
             Assert.Equal({"Discover"}, responder.RequestTexts())
-            Assert.Equal("PDU, 127.0.0.21, 00:0C:15:00:00:21", form.lblReply.Text)
+            Assert.Equal("PDU, 127.0.0.24, 00:0C:15:00:00:21", form.lblReply.Text)
             form.Close()
         End Using
     End Sub
@@ -112,6 +112,12 @@ Public Class DiscoveryTests
             device.Posts.Clear()
             dlg.btnSequenceOff.PerformClick()
             Assert.Equal({"outlet=3&command=OFF&OutletDelay=1", "outlet=5&command=OFF&OutletDelay=1"}, device.Posts)
+
+            ' An unreachable device is reported, and the buttons work again.
+            device.Dispose()
+            dlg.btnSequence.PerformClick()
+            Assert.Equal(1, answerer.OtherDialogs)
+            Assert.True(dlg.btnSequence.Enabled)
             dlg.Close()
         End Using
     End Sub
@@ -173,6 +179,14 @@ Public Class DiscoveryTests
             Assert.Equal(1, answerer.OtherDialogs)
             Assert.Empty(responder.Requests)
             Assert.True(dlg.Enabled)
+
+            ' A gateway that is no address is reported, and the form can be corrected.
+            dlg.txtIPAddress.Text = "127.0.0.28"
+            dlg.txtGateway.Text = "300.0.0.1"
+            dlg.btnAppy.PerformClick()
+            Assert.Equal(2, answerer.OtherDialogs)
+            Assert.Empty(responder.Requests)
+            Assert.True(dlg.Enabled)
             dlg.Close()
         End Using
     End Sub
@@ -205,6 +219,36 @@ Public Class DiscoveryTests
                 count += client.GetStream().Read(frame, count, frame.Length - count)
             Loop
             Assert.Equal(New Byte() {&HFE, &H10, &H0, &H2, &H2}.Concat(Text.Encoding.ASCII.GetBytes("user|password")).Concat({&H40, &HFF}), frame)
+            Assert.True(form.btnOutlet1ON.Enabled)
+
+            ' A ping and another frame that arrive in one read are both handled.
+            Dim frames As Byte() = {&HFE, &H3, &H0, &H1, &H0, &H2, &HFF, &HFE, &H4, &H0, &H41, &H1, &H1, &H45, &HFF}
+            client.GetStream().Write(frames, 0, frames.Length)
+            Dim answer(6) As Byte
+            count = 0
+            Do While count < answer.Length
+                count += client.GetStream().Read(answer, count, answer.Length - count)
+            Loop
+            Assert.Equal(New Byte() {&HFE, &H3, &H0, &H1, &H10, &H12, &HFF}, answer)
+            PumpUntil(Function() form.txtStatus.Text.Contains("fe 4 0 41 1 1 45 ff"))
+            Assert.Contains("fe 4 0 41 1 1 45 ff", form.txtStatus.Text)
+        End Using
+        form.Close()
+        listener.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub ControlTest_LogsAFailedConnectAndLetsLoginBeTriedAgain()
+        Dim form As New ControlTest()
+        form.Show()
+        form.btnLogin.PerformClick()
+        Assert.StartsWith("Error: ", form.txtStatus.Text)
+        Assert.False(form.btnOutlet1ON.Enabled)
+
+        Dim listener As New TcpListener(IPAddress.Parse("127.0.0.22"), 60000)
+        listener.Start()
+        form.btnLogin.PerformClick()
+        Using client As TcpClient = listener.AcceptTcpClient()
             Assert.True(form.btnOutlet1ON.Enabled)
         End Using
         form.Close()

@@ -28,6 +28,8 @@ Friend Class UdpResponder
     Implements IDisposable
     Private ReadOnly _udp As New UdpClient()
     Public ReadOnly Requests As New List(Of Byte())
+    ''' <summary>When set, the replies come from this address instead, as a device's do when it answers a broadcast.</summary>
+    Public ReplyFrom As String
 
     Public Sub New(ByVal address As String, ByVal port As Integer, ParamArray replies As String())
         _udp.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
@@ -41,8 +43,9 @@ Friend Class UdpResponder
                         SyncLock Requests
                             Requests.Add(request)
                         End SyncLock
+                        Dim replier As UdpClient = If(ReplyFrom Is Nothing, _udp, New UdpClient(New IPEndPoint(IPAddress.Parse(ReplyFrom), 0)))
                         For Each reply As String In replies
-                            _udp.Send(Latin1.GetBytes(reply), reply.Length, sender)
+                            replier.Send(Latin1.GetBytes(reply), reply.Length, sender)
                         Next
                     Loop
                 Catch ex As Exception

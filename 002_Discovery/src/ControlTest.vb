@@ -60,9 +60,14 @@ Public Class ControlTest
         LoginMessage = LoginHeader.Concat(LoginDetails).Concat(LoginChecksum).ToArray()
 
         ' A second click reuses the open connection instead of connecting again.
-        If Not tcp.Connected Then
-            tcp.Connect(ConfigurationManager.AppSettings("ControlTestAddress"), 60000)
-        End If
+        Try
+            If Not tcp.Connected Then
+                tcp.Connect(ConfigurationManager.AppSettings("ControlTestAddress"), 60000)
+            End If
+        Catch ex As Exception
+            WriteToLog("Error: " & ex.Message + vbCrLf)
+            Exit Sub
+        End Try
 
 
         If tcp.Connected Then
@@ -76,9 +81,12 @@ Public Class ControlTest
             WriteToLog("Logged In!" & vbCrLf)
         End If
 
-        Dim ts1 As Threading.ThreadStart = New Threading.ThreadStart(AddressOf PingListener)
-        listener = New Threading.Thread(ts1)
-        listener.Start()
+        ' A second click keeps the listener that is already reading the stream.
+        If listener Is Nothing OrElse Not listener.IsAlive Then
+            Dim ts1 As Threading.ThreadStart = New Threading.ThreadStart(AddressOf PingListener)
+            listener = New Threading.Thread(ts1)
+            listener.Start()
+        End If
 
         btnOutlet1ON.Enabled = True
         btO1OFF.Enabled = True
@@ -113,39 +121,45 @@ Public Class ControlTest
                         myReadBuffer(i) = 0
                     Next
 
-                    nwStream.Read(myReadBuffer, 0, tcp.ReceiveBufferSize)
+                    Dim count As Integer = nwStream.Read(myReadBuffer, 0, tcp.ReceiveBufferSize)
+                    Dim start As Integer = 0
 
-                    ' Stops at the first &HFF byte, which ends every frame this form sends. Text
-                    ' starts at index 5, after the five header bytes.
-                    For i = 0 To tcp.ReceiveBufferSize - 1
-                        If myReadBuffer(i) <> 255 Then
-                            SaveString = SaveString & String.Format("{0:x}", myReadBuffer(i))
-                            If i > 4 Then
-                                ASCIIString = ASCIIString & Encoding.ASCII.GetString(myReadBuffer, i, 1)
+                    ' Each pass takes one frame of the bytes read, up to its &HFF byte, which ends
+                    ' every frame this form sends. Text starts after the frame's five header bytes.
+                    Do While start < count
+                        SaveString = ""
+                        ASCIIString = ""
+                        For i = start To count - 1
+                            If myReadBuffer(i) <> 255 Then
+                                SaveString = SaveString & String.Format("{0:x}", myReadBuffer(i))
+                                If i - start > 4 Then
+                                    ASCIIString = ASCIIString & Encoding.ASCII.GetString(myReadBuffer, i, 1)
+                                End If
+                                SaveString = SaveString & " "
+                            Else
+                                SaveString = SaveString & String.Format("{0:x}", myReadBuffer(i))
+                                If i - start > 4 Then
+                                    ASCIIString = ASCIIString & Encoding.ASCII.GetString(myReadBuffer, i, 1)
+                                End If
+                                SaveString = SaveString & " "
+                                Exit For
                             End If
-                            SaveString = SaveString & " "
+                        Next
+
+                        SaveString = SaveString & vbCrLf & vbCrLf
+                        ASCIIString = ASCIIString & vbCrLf & vbCrLf
+
+                        ' Frames with byte 3 equal to 1 are answered with the fixed ping reply, and
+                        ' their hex is not logged.
+                        If myReadBuffer(start + 3) = 1 Then
+                            Dim PingString As String = "Ping Response Sent."
+                            nwStream.Write(pingresponse, 0, pingresponse.Length)
                         Else
-                            SaveString = SaveString & String.Format("{0:x}", myReadBuffer(i))
-                            If i > 4 Then
-                                ASCIIString = ASCIIString & Encoding.ASCII.GetString(myReadBuffer, i, 1)
-                            End If
-                            SaveString = SaveString & " "
-                            Exit For
+                            WriteToLog(SaveString)
                         End If
-                    Next
-
-                    SaveString = SaveString & vbCrLf & vbCrLf
-                    ASCIIString = ASCIIString & vbCrLf & vbCrLf
-
-                    ' Frames with byte 3 equal to 1 are answered with the fixed ping reply, and
-                    ' their hex is not logged.
-                    If myReadBuffer(3) = 1 Then
-                        Dim PingString As String = "Ping Response Sent."
-                        nwStream.Write(pingresponse, 0, pingresponse.Length)
-                    Else
-                        WriteToLog(SaveString)
-                    End If
-                    WriteToLog(ASCIIString)
+                        WriteToLog(ASCIIString)
+                        start = i + 1
+                    Loop
 
                 End If
                 ' Polls every 2 ms instead of blocking on Read, so the loop notices the connection
@@ -168,9 +182,7 @@ Public Class ControlTest
             listener.Abort()
         Loop
 
-        If tcp.Connected Then
-            tcp.Close()
-        End If
+        tcp.Close()
 
     End Sub
 

@@ -148,6 +148,7 @@ Partial Public Class Sequence
         Catch ex As Exception
             Throw ex
         Finally
+            If response IsNot Nothing Then response.Close()
             ' RetryAuthentication is public and is reset at the start of every call. If it is true
             ' when this block runs, the whole request repeats recursively with whatever
             ' credentials are now in Globals.
@@ -308,19 +309,23 @@ Partial Public Class Sequence
         Sorting(Of Outlet).SortList(_outlets2, "SeqOrder")
 
         Dim finalCount As Integer = 0
-        For Each o As Outlet In _outlets2
-            If (o.SeqOrder > 0) Then
-                finalCount += 1
-                If (SendOutletCommand(o, "ON")) Then
-                    ' Delay is in seconds. For sequenced delays of 2, 5 and 9, the waits are 2 s
-                    ' and then 5 s, and the last outlet's 9 is unused. The sleep blocks the UI
-                    ' thread, which is why Refresh runs before it.
-                    If (finalCount < count) Then
-                        Threading.Thread.Sleep(o.Delay * 1000)
+        Try
+            For Each o As Outlet In _outlets2
+                If (o.SeqOrder > 0) Then
+                    finalCount += 1
+                    If (SendOutletCommand(o, "ON")) Then
+                        ' Delay is in seconds. For sequenced delays of 2, 5 and 9, the waits are 2 s
+                        ' and then 5 s, and the last outlet's 9 is unused. The sleep blocks the UI
+                        ' thread, which is why Refresh runs before it.
+                        If (finalCount < count) Then
+                            Threading.Thread.Sleep(o.Delay * 1000)
+                        End If
                     End If
                 End If
-            End If
-        Next
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
         btnSequence.Enabled = True
         btnSequenceOff.Enabled = True
         Me.Cursor = Cursors.Default
@@ -359,16 +364,20 @@ Partial Public Class Sequence
         Sorting(Of Outlet).SortList(_outlets2, "SeqOrder desc")
 
         Dim finalCount As Integer = 0
-        For Each o As Outlet In _outlets2
-            If (o.SeqOrder > 0) Then
-                finalCount += 1
-                If (SendOutletCommand(o, "OFF")) Then
-                    If (finalCount < count) Then
-                        Threading.Thread.Sleep(o.Delay * 1000)
+        Try
+            For Each o As Outlet In _outlets2
+                If (o.SeqOrder > 0) Then
+                    finalCount += 1
+                    If (SendOutletCommand(o, "OFF")) Then
+                        If (finalCount < count) Then
+                            Threading.Thread.Sleep(o.Delay * 1000)
+                        End If
                     End If
                 End If
-            End If
-        Next
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
         btnSequence.Enabled = True
         btnSequenceOff.Enabled = True
         Me.Cursor = Cursors.Default

@@ -122,6 +122,8 @@ Public Class SetIP
 
         Catch ex As Exception
             Throw ex
+        Finally
+            u.Close()
         End Try
 
     End Sub
@@ -219,6 +221,7 @@ Public Class SetIP
         Catch ex As Exception
             Throw ex
         Finally
+            If response IsNot Nothing Then response.Close()
             If RetryAuthentication Then
                 SendRequest()
             ElseIf _authenticationFailed Then

@@ -31,13 +31,13 @@ Public Class UDPTest
         Dim receiveBytes As Byte()
 
 
-        udpSock.Connect(broadcast)
-        send = udpSock.Send(CommBytes, CommBytes.Length)
+        send = udpSock.Send(CommBytes, CommBytes.Length, broadcast)
 
         udpSock.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), s)
-        Do Until _messageReceived
+        Do Until _messageReceived Or IsDisposed
             Thread.Sleep(100)
         Loop
+        udpSock.Close()
 
     End Sub
 
@@ -57,9 +57,9 @@ Public Class UDPTest
             _messageReceived = True
 
         Catch ex As SocketException
-            Throw ex
+
         Catch ex As Exception
-            Throw ex
+
         End Try
     End Sub
 

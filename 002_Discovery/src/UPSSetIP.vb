@@ -70,8 +70,7 @@ Public Class UPSSetIP
     End Sub
 
     Private Sub SendCommunication()
-        'Create a UDP Client with local port set to listening port
-        Dim aUDPClient As New UdpClient(53566)
+        Dim aUDPClient As UdpClient = Nothing
         'Set and IPAddress for the external port that is also 53566
         Dim externalEndPoint As New IPEndPoint(IPAddress.Parse(_UPS.BodySection.Body.IPAddress),
     53566)
@@ -83,11 +82,13 @@ Public Class UPSSetIP
         Dim myIPEndPoint = New IPEndPoint(IPAddress.Parse(_UPS.BodySection.Body.IPAddress), 0)
         Dim state As New UDPState()
         state.RemoteEndPoint = externalEndPoint
-        state.Client = aUDPClient
         ' Disabled for the whole exchange so Apply cannot be pressed again mid-send.
         Me.Enabled = False
 
         Try
+            'Create a UDP Client with local port set to listening port
+            aUDPClient = New UdpClient(53566)
+            state.Client = aUDPClient
 
             ' The new IP address is not stored in the body; it goes to SetIP separately, so the
             ' body's IPAddress still holds the current address the packet is sent to.
@@ -137,6 +138,7 @@ Public Class UPSSetIP
             MyBase.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message)
+            Me.Enabled = True
         Finally
             If aUDPClient IsNot Nothing Then
                 aUDPClient.Close()
