@@ -47,6 +47,7 @@ Friend Class UdpResponder
                         For Each reply As String In replies
                             replier.Send(Latin1.GetBytes(reply), reply.Length, sender)
                         Next
+                        If replier IsNot _udp Then replier.Close()
                     Loop
                 Catch ex As Exception
                 End Try
