@@ -43,7 +43,7 @@ Partial Public Class Sequence
             ' Only a port that parses, is above zero and is not 80 is appended. "8080" turns
             ' _domain into the address plus ":8080", while "80", "0" or non-numeric text leave the
             ' bare address.
-            If ((Integer.Parse(CStr(p)) > 0) And (Integer.Parse(CStr(p)) <> 80)) Then
+            If ((p > 0) And (p <> 80)) Then
                 _domain += ":" & p
             End If
         End If
@@ -104,7 +104,7 @@ Partial Public Class Sequence
             ' The model is taken only when at least eight fields came back. Otherwise _modelNumber
             ' stays Nothing and GetControls adds no outlets.
             If (lineParts.Length >= 8) Then
-                _modelNumber = lineParts(5).ToString
+                _modelNumber = lineParts(5)
             End If
 
             DataGridView1.AutoGenerateColumns = False

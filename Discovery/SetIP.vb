@@ -58,7 +58,7 @@ Public Class SetIP
         Dim port As Integer = 0
 
         If Integer.TryParse(_httpPort, port) Then
-            If Integer.Parse(CStr(port)) > 0 And Not (Integer.Parse(CStr(port)) = 80) Then
+            If port > 0 And Not (port = 80) Then
                 _domain &= ":" & _httpPort
             End If
         End If
