@@ -28,10 +28,6 @@ Public Class ControlTest
 
     Private Sub btnLogin_Click(sender As Object, e As EventArgs) Handles btnLogin.Click
 
-        Dim x As Integer = 0
-        Dim serverIP As New IPAddress(New Byte() {&HC0, &HA8, &H8, &H14})
-        Dim serverEndPoint As New IPEndPoint(serverIP, 60000)
-        Dim serverpoll As IPEndPoint = serverEndPoint
         Dim rxdata(251) As Byte
 
         'Login
@@ -83,8 +79,7 @@ Public Class ControlTest
 
         ' A second click keeps the listener that is already reading the stream.
         If listener Is Nothing OrElse Not listener.IsAlive Then
-            Dim ts1 As Threading.ThreadStart = New Threading.ThreadStart(AddressOf PingListener)
-            listener = New Threading.Thread(ts1)
+            listener = New Threading.Thread(AddressOf PingListener)
             listener.Start()
         End If
 
@@ -152,7 +147,6 @@ Public Class ControlTest
                         ' Frames with byte 3 equal to 1 are answered with the fixed ping reply, and
                         ' their hex is not logged.
                         If myReadBuffer(start + 3) = 1 Then
-                            Dim PingString As String = "Ping Response Sent."
                             nwStream.Write(pingresponse, 0, pingresponse.Length)
                         Else
                             WriteToLog(SaveString)
@@ -201,9 +195,6 @@ Public Class ControlTest
     Private Sub btnOutlet1ON_Click(sender As Object, e As EventArgs) Handles btnOutlet1ON.Click
 
         Dim command As Byte() = {&HFE, &HA, &H0, &H80, &H2, &H30, &H30, &H30, &H31, &H7C, &H39, &H39, &H39, &HFF}
-        Dim SaveString As String = ""
-        Dim ASCIIString As String = ""
-        Dim rxdata(251) As Byte
 
         Try
             If tcp.Connected Then
@@ -222,9 +213,6 @@ Public Class ControlTest
     Private Sub btO1OFF_Click(sender As Object, e As EventArgs) Handles btO1OFF.Click
 
         Dim command As Byte() = {&HFE, &H9, &H0, &H41, &H1, &H1, &H0, &H0, &H0, &H0, &H0, &H4A, &HFF}
-        Dim SaveString As String = ""
-        Dim ASCIIString As String = ""
-        Dim rxdata(251) As Byte
 
         Try
             If tcp.Connected Then

@@ -83,10 +83,6 @@ Partial Public Class Sequence
         Try
 
 
-            Dim encoding As System.Text.ASCIIEncoding = New ASCIIEncoding() 'Use UTF8Encoding for XML and UTF8
-            Dim postData As String = "something"
-            Dim byteData() As Byte = encoding.GetBytes(postData)
-
             response = CType(request.GetResponse(), HttpWebResponse)
             Console.WriteLine("Content length is {0}", response.ContentLength)
             Console.WriteLine("Content type is {0}", response.ContentType)
@@ -167,10 +163,6 @@ Partial Public Class Sequence
         request.Credentials = New NetworkCredential(Globals._httpUserName, Globals._httpPassword)
         request.PreAuthenticate = True
         Try
-            Dim encoding As System.Text.ASCIIEncoding = New ASCIIEncoding() 'Use UTF8Encoding for XML and UTF8
-            Dim postData As String = "something"
-            Dim byteData() As Byte = encoding.GetBytes(postData)
-
             Dim response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
 
             Dim receiveStream As Stream = response.GetResponseStream()
@@ -256,7 +248,7 @@ Partial Public Class Sequence
             Dim receiveStream As Stream = response.GetResponseStream()
             Dim readStream As New StreamReader(receiveStream, System.Text.Encoding.UTF7)
 
-            Dim pageSource As String = readStream.ReadToEnd()
+            readStream.ReadToEnd()
 
             response.Close()
             readStream.Close()

@@ -86,13 +86,9 @@ Public Class SetIP
         Dim u As New UdpClient()
         Dim e As New IPEndPoint(IPAddress.Parse(_IPAddress), 54632)
 
-        Dim receiveEndpoint As IPEndPoint = e
-        Dim port As Short = 0
-        Dim DeviceEndPoint As New IPEndPoint(IPAddress.Parse(_IPAddress), port)
         Dim s As New UDPState
         s.RemoteEndPoint = e
         s.Client = u
-        Dim receiveBytes As Byte()
 
         Try
 
@@ -190,11 +186,6 @@ Public Class SetIP
 
         Try
 
-            ' Create a new encoding, create array of bytes.
-            Dim asciiEncoding As New System.Text.ASCIIEncoding()
-            Dim postData As String = "something"
-            Dim postBytes As Byte() = asciiEncoding.GetBytes(postData)
-
             ' Get response 
             response = CType(request.GetResponse, HttpWebResponse)
 
@@ -205,7 +196,7 @@ Public Class SetIP
             ' Get the response stream into a reader
             Dim responseStream As IO.Stream = response.GetResponseStream()
             Dim reader As New IO.StreamReader(responseStream, System.Text.Encoding.UTF7)
-            Dim html As String = reader.ReadToEnd()
+            reader.ReadToEnd()
             response.Close()
             reader.Close()
         Catch wx As WebException

@@ -12,26 +12,20 @@ Public Class UDPTest
 
     Private Sub ReceiveMessages()
 
-        Dim PACKETSIZE As Integer = 0
         Dim broadcast As New IPEndPoint(IPAddress.Parse(ConfigurationManager.AppSettings("DiscoveryAddress")), 54632)
         Dim udpSock As New UdpClient()
         udpSock.EnableBroadcast = True
         'Client to Server
-        Dim broadcastEndPoint As IPEndPoint = broadcast
-        Dim comm As String = "Discover"
-        Dim CommBytes As Byte() = Encoding.ASCII.GetBytes(comm)
-        Dim send As Integer = 0
-        Dim RemotePort As Integer = 0
+        Dim CommBytes As Byte() = Encoding.ASCII.GetBytes("Discover")
         'Server Receive
         Dim receiveEndpoint As New IPEndPoint(IPAddress.Any, 54632)
         Dim s As New UDPState
 
         s.RemoteEndPoint = receiveEndpoint
         s.Client = udpSock
-        Dim receiveBytes As Byte()
 
 
-        send = udpSock.Send(CommBytes, CommBytes.Length, broadcast)
+        udpSock.Send(CommBytes, CommBytes.Length, broadcast)
 
         udpSock.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), s)
         Do Until _messageReceived Or IsDisposed

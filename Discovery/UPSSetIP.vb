@@ -74,12 +74,9 @@ Public Class UPSSetIP
         'Set and IPAddress for the external port that is also 53566
         Dim externalEndPoint As New IPEndPoint(IPAddress.Parse(_UPS.BodySection.Body.IPAddress),
     53566)
-        Dim hostIPEndPoint As IPEndPoint = externalEndPoint
         Dim recvBuf As Short = 0
         Dim aRequest As Byte()
-        Dim message(4) As Byte
         Dim body = _UPS.BodySection.Body
-        Dim myIPEndPoint = New IPEndPoint(IPAddress.Parse(_UPS.BodySection.Body.IPAddress), 0)
         Dim state As New UDPState()
         state.RemoteEndPoint = externalEndPoint
         ' Disabled for the whole exchange so Apply cannot be pressed again mid-send.
