@@ -37,21 +37,21 @@ Public Class ControlTest
         Dim LoginMessage As Byte()
         Dim LoginCommand As Byte() = {&HFE, &H9, &H0, &H20, &H1, &H1, &H1, &H0, &H0, &H0, &H0, &H2A, &HFF}
         Dim i As Integer = 0
-        Dim v2 As Integer
+        Dim sum As Integer
 
 
         ' Checksum covers header and details only, not the trailing checksum bytes. Example: the
         ' header alone sums to 254+16+0+2+2 = 274.
         For i = 0 To LoginHeader.Length - 1
-            v2 += LoginHeader(i)
+            sum += LoginHeader(i)
         Next
         For i = 0 To LoginDetails.Length - 1
-            v2 += LoginDetails(i)
+            sum += LoginDetails(i)
         Next
 
         ' Keeps only the low 7 bits, so 274 gives 274 And 127 = 18. The second checksum byte stays
         ' &HFF, which ends the frame.
-        LoginChecksum(0) = v2 And 127
+        LoginChecksum(0) = sum And 127
 
         LoginMessage = LoginHeader.Concat(LoginDetails).Concat(LoginChecksum).ToArray()
 

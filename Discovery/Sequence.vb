@@ -38,13 +38,13 @@ Partial Public Class Sequence
         _httpPort = IPSettings(7)
 
         _domain = _IPAddress
-        Dim p As Integer = 0
-        If (Integer.TryParse(_httpPort, p)) Then
+        Dim port As Integer = 0
+        If (Integer.TryParse(_httpPort, port)) Then
             ' Only a port that parses, is above zero and is not 80 is appended. "8080" turns
             ' _domain into the address plus ":8080", while "80", "0" or non-numeric text leave the
             ' bare address.
-            If ((p > 0) And (p <> 80)) Then
-                _domain += ":" & p
+            If ((port > 0) And (port <> 80)) Then
+                _domain += ":" & port
             End If
         End If
 
@@ -292,17 +292,17 @@ Partial Public Class Sequence
         Me.Refresh()
 
         ' The sort works on a copy, so _outlets, which is bound to the grid, keeps its row order.
-        Dim _outlets2 As List(Of Outlet) = New List(Of Outlet)
+        Dim sortedOutlets As List(Of Outlet) = New List(Of Outlet)
         For Each o As Outlet In _outlets
-            _outlets2.Add(o)
+            sortedOutlets.Add(o)
         Next
 
         ' Outlets with order 0 sort first but are skipped in the loop below.
-        Sorting(Of Outlet).SortList(_outlets2, "SeqOrder")
+        Sorting(Of Outlet).SortList(sortedOutlets, "SeqOrder")
 
         Dim finalCount As Integer = 0
         Try
-            For Each o As Outlet In _outlets2
+            For Each o As Outlet In sortedOutlets
                 If (o.SeqOrder > 0) Then
                     finalCount += 1
                     If (SendOutletCommand(o, "ON")) Then
@@ -346,18 +346,18 @@ Partial Public Class Sequence
         Me.Refresh()
 
 
-        Dim _outlets2 As List(Of Outlet) = New List(Of Outlet)
+        Dim sortedOutlets As List(Of Outlet) = New List(Of Outlet)
         For Each o As Outlet In _outlets
-            _outlets2.Add(o)
+            sortedOutlets.Add(o)
         Next
 
         ' Descending order switches the highest order number off first. Each wait uses the delay
         ' of the outlet just switched off.
-        Sorting(Of Outlet).SortList(_outlets2, "SeqOrder desc")
+        Sorting(Of Outlet).SortList(sortedOutlets, "SeqOrder desc")
 
         Dim finalCount As Integer = 0
         Try
-            For Each o As Outlet In _outlets2
+            For Each o As Outlet In sortedOutlets
                 If (o.SeqOrder > 0) Then
                     finalCount += 1
                     If (SendOutletCommand(o, "OFF")) Then

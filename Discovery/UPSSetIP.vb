@@ -74,7 +74,7 @@ Public Class UPSSetIP
         'Set and IPAddress for the external port that is also 53566
         Dim externalEndPoint As New IPEndPoint(IPAddress.Parse(_UPS.BodySection.Body.IPAddress),
     53566)
-        Dim recvBuf As Short = 0
+        Dim waitPasses As Short = 0
         Dim aRequest As Byte()
         Dim body = _UPS.BodySection.Body
         Dim state As New UDPState()
@@ -110,15 +110,15 @@ Public Class UPSSetIP
                 Timer1.Interval = 5000
                 Timer1.Start()
 
-                recvBuf = 0
+                waitPasses = 0
                 ' The wait is capped at 200 passes of 10 ms, about 2 seconds. The first reply sets
                 ' timesUp and ends it early.
-                While Not timesUp And recvBuf < 200
+                While Not timesUp And waitPasses < 200
                     If messageReceived Then
                         messageReceived = False
                         aUDPClient.BeginReceive(New AsyncCallback(AddressOf ReceiveCallback), state)
                     End If
-                    recvBuf += 1
+                    waitPasses += 1
                     System.Threading.Thread.Sleep(10)
                 End While
                 If _msgs.Count = 0 Then
@@ -183,7 +183,7 @@ Public Class UPSSetIP
     ''' <summary>
     ''' The shared credentials are cleared so the next dialog has to ask for them again.
     ''' </summary>
-    Private Sub SetIP_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+    Private Sub UPSSetIP_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
         _httpUserName = ""
         _httpPassword = ""
 

@@ -36,11 +36,11 @@ Public Class EncryptionSection
     ''' </summary>
     Public Property EncryptionKeyLength() As Short
         Get
-            Dim z As Short = 0
+            Dim keyLength As Short = 0
             For i As Integer = 0 To 3
-                If Me.data.EncryptionKeyLength(i) Then z = z Or CShort(1 << i)
+                If Me.data.EncryptionKeyLength(i) Then keyLength = keyLength Or CShort(1 << i)
             Next
-            Return z
+            Return keyLength
         End Get
         Set(ByVal value As Short)
             Me.data.EncryptionKeyLength = New System.Collections.BitArray(4)

@@ -51,12 +51,12 @@ Public Class TokenSection
     ''' </summary>
     Public Property CommandID() As System.Collections.BitArray
         Get
-            Dim outBytes As New System.Collections.BitArray(4)
-            outBytes(3) = Me.bits.Item(3)
-            outBytes(2) = Me.bits.Item(2)
-            outBytes(1) = Me.bits.Item(1)
-            outBytes(0) = Me.bits.Item(0)
-            Return outBytes
+            Dim commandBits As New System.Collections.BitArray(4)
+            commandBits(3) = Me.bits.Item(3)
+            commandBits(2) = Me.bits.Item(2)
+            commandBits(1) = Me.bits.Item(1)
+            commandBits(0) = Me.bits.Item(0)
+            Return commandBits
         End Get
         Set(ByVal value As System.Collections.BitArray)
             If value.Length = 4 Then
