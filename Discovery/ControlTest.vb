@@ -1,6 +1,5 @@
 Option Strict Off
 
-Imports System.Net
 Imports System.Net.Sockets
 
 Imports System.IO
